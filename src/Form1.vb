@@ -80,7 +80,7 @@ Public Class Form1
     End Sub
     ''' <summary>
     ''' The form stays invisible. It stops leftover helpers, starts one installed edition, stops the
-    ''' _start helpers and then disposes itself.
+    ''' _start helpers, runs Starter until shutdown and then disposes itself.
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Opacity = 0
@@ -227,7 +227,7 @@ Public Class Form1
                 GoTo out
             End If
             If System.IO.File.Exists("EasyCloud\easycloud.exe") Then
-
+                Process.Start("EasyCloud\EasyCloud.exe")
                 GoTo out
             End If
             If System.IO.File.Exists("DocuKeeper_Server\docukeeper.exe") Then
@@ -416,6 +416,7 @@ out:
         Catch ex As Exception
 
         End Try
+        Starter()
         Me.Dispose()
     End Sub
 
@@ -465,7 +466,7 @@ out:
             Do While tf = True
                 Application.DoEvents()
                 If Process.GetProcessesByName("AFBPortable").Length = 0 Then
-                    If System.IO.File.Exists("c:\SelviRexSoft\AFBPortable\exitnormal") Then
+                    If System.IO.File.Exists("c:\itsoulsoft\afbportable\exitnormal") Then
                         Dim mydir As String = System.IO.File.ReadAllText("c:\itsoulsoft\afbportable\exitnormal").Trim()
                         Dim driveinfo As New System.IO.DriveInfo(mydir)
                         If driveinfo.IsReady Then
