@@ -5,7 +5,7 @@ Public Class Form1
    ByVal dwMinimumWorkingSetSize As Integer, _
    ByVal dwMaximumWorkingSetSize As Integer) As Integer
 
-    Dim foldername As String
+    Dim foldername As String = My.Application.Info.DirectoryPath
     ''' <summary>
     ''' Keeps the Starter loop running. Form1_Closing sets it False during shutdown to stop that
     ''' loop.
