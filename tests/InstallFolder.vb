@@ -16,8 +16,8 @@ Public Class InstallFolder
     End Sub
 
     ''' <summary>
-    ''' Puts the stand-in edition where Process.Start runs startName and, given checkName, a file
-    ''' where File.Exists looks for it. The serialkey.txt and serverip.info already beside the
+    ''' Puts the stand-in edition where Process.Start runs startName and, given checkName, where
+    ''' File.Exists looks for it (Mono loads that file first when the names match). The serialkey.txt and serverip.info already beside the
     ''' program are linked from the stand-in's folder to where Form1 copies them, so its record
     ''' shows what was copied before it started. Returns the path of that record.
     ''' </summary>
@@ -26,7 +26,8 @@ Public Class InstallFolder
         Dim editionFolder As String = Path.GetDirectoryName(edition)
         Directory.CreateDirectory(editionFolder)
         File.Copy(Path.Combine(Bin, "Edition.exe"), edition)
-        If checkName IsNot Nothing Then File.WriteAllText(Path.Combine(Folder, checkName), "")
+        If checkName IsNot Nothing Then File.Copy(edition, Path.Combine(Folder, checkName))
+
         For Each name As String In {"serialkey.txt", "serverip.info"}
             Dim copied As String = Folder & "\" & startName.Remove(startName.LastIndexOf("\") + 1) & name
             If File.Exists(Folder & "\" & name) Then Run("ln",
@@ -62,7 +63,14 @@ Public Class InstallFolder
         Return If(File.Exists(path), File.ReadAllText(path), "")
     End Function
 
-    Public Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
+    ''' <summary>True when 2 seconds on there is still no record, time enough for a started stand-in.</summary>
+    Public Shared Function NotStarted(record As String) As Boolean
+        Threading.Thread.Sleep(2000)
+        Return Not File.Exists(record)
+    End Function
+
+    Public Shared Function WaitFor(
+condition As Func(Of Boolean)) As Boolean
         Dim deadline As Date = Now.AddSeconds(20)
         Do Until condition() OrElse Now > deadline
             Threading.Thread.Sleep(100)

@@ -7,8 +7,8 @@ Public Class LaunchTests
             Dim client As String = install.AddEdition("AFB-Enterprise_Client\AFBSoft.exe", "AFB-Enterprise_Client\afbsoft.exe")
             install.StartProgram()
             Assert.StartsWith("started in", InstallFolder.Record(easyCloud))
-            Threading.Thread.Sleep(2000)
-            Assert.False(File.Exists(client))
+            Assert.True(InstallFolder.NotStarted(client))
+
         End Using
     End Sub
 

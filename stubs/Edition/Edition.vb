@@ -3,10 +3,10 @@
 ' and serverip.info it finds there, then ends.
 Module Edition
     Sub Main()
-        ' Started as Dir\AFBSoft.exe, Mono on Linux keeps the backslash in this path; Windows reads
-        ' both \ and / as separators, and so does this.
-        Dim location As String = GetType(Edition).Assembly.Location
-        Dim folder As String = location.Remove(location.LastIndexOfAny("\/".ToCharArray()))
+        ' Started as Dir\AFBSoft.exe, Mono on Linux keeps the backslashes in this path, where
+        ' Windows reads them as separators.
+        Dim folder As String = IO.Path.GetDirectoryName(GetType(Edition).Assembly.Location.Replace("\"c, IO.Path.DirectorySeparatorChar))
+
         Dim record As String = "started in " & folder & vbLf
         For Each name As String In {"serialkey.txt", "serverip.info"}
             Dim path As String = IO.Path.Combine(folder, name)
