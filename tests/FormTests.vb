@@ -82,8 +82,9 @@ Public Class CloseTests
         Using install As New InstallFolder
             Dim helper As Process = install.RunHelper("AFBSoft_start")
             Dim form As New Form1
-            Dim handle As IntPtr = form.Handle
+            Dim handle As IntPtr = form.Handle ' Close sends WM_CLOSE only to a form with a handle.
             form.Close()
+
             Assert.True(form.IsDisposed)
             Threading.Thread.Sleep(500)
             Assert.False(helper.HasExited)
