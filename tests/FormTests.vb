@@ -51,7 +51,6 @@ Public Class StartTests
         install.RunHelper("AFBPortable")
         Form1.Start("X")
         Assert.True(InstallFolder.NotStarted(first))
-
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -84,7 +83,6 @@ Public Class CloseTests
             Dim form As New Form1
             Dim handle As IntPtr = form.Handle ' Close sends WM_CLOSE only to a form with a handle.
             form.Close()
-
             Assert.True(form.IsDisposed)
             Threading.Thread.Sleep(500)
             Assert.False(helper.HasExited)

@@ -17,9 +17,10 @@ Public Class InstallFolder
 
     ''' <summary>
     ''' Puts the stand-in edition where Process.Start runs startName and, given checkName, where
-    ''' File.Exists looks for it (Mono loads that file first when the names match). The serialkey.txt and serverip.info already beside the
-    ''' program are linked from the stand-in's folder to where Form1 copies them, so its record
-    ''' shows what was copied before it started. Returns the path of that record.
+    ''' File.Exists looks for it (Mono loads that file first when the names match). The
+    ''' serialkey.txt and serverip.info already beside the program are linked from the stand-in's
+    ''' folder to where Form1 copies them, so its record shows what was copied before it started.
+    ''' Returns the path of that record.
     ''' </summary>
     Public Function AddEdition(startName As String, Optional checkName As String = Nothing) As String
         Dim edition As String = Path.Combine(Folder, startName.Replace("\", "/"))
@@ -27,11 +28,9 @@ Public Class InstallFolder
         Directory.CreateDirectory(editionFolder)
         File.Copy(Path.Combine(Bin, "Edition.exe"), edition)
         If checkName IsNot Nothing Then File.Copy(edition, Path.Combine(Folder, checkName))
-
         For Each name As String In {"serialkey.txt", "serverip.info"}
             Dim copied As String = Folder & "\" & startName.Remove(startName.LastIndexOf("\") + 1) & name
-            If File.Exists(Folder & "\" & name) Then Run("ln",
- String.Format("-s '{0}' '{1}'", copied, Path.Combine(editionFolder, name))).WaitForExit()
+            If File.Exists(Folder & "\" & name) Then Run("ln", String.Format("-s '{0}' '{1}'", copied, Path.Combine(editionFolder, name))).WaitForExit()
         Next
         Return Path.Combine(editionFolder, "started.txt")
     End Function
@@ -69,8 +68,7 @@ Public Class InstallFolder
         Return Not File.Exists(record)
     End Function
 
-    Public Shared Function WaitFor(
-condition As Func(Of Boolean)) As Boolean
+    Public Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
         Dim deadline As Date = Now.AddSeconds(20)
         Do Until condition() OrElse Now > deadline
             Threading.Thread.Sleep(100)

@@ -8,7 +8,6 @@ Public Class LaunchTests
             install.StartProgram()
             Assert.StartsWith("started in", InstallFolder.Record(easyCloud))
             Assert.True(InstallFolder.NotStarted(client))
-
         End Using
     End Sub
 
@@ -32,7 +31,6 @@ Public Class LaunchTests
         Using install As New InstallFolder
             File.WriteAllText(install.Folder & "\serverip.info", "127.0.0.1")
             Dim client As String = install.AddEdition("AFB-FolderSync_Client\AFBSoft.exe", "AFB-FolderSync_Client\afbsoft.exe")
-
             install.StartProgram()
             Assert.EndsWith("serialkey.txt: (none)" & vbLf & "serverip.info: 127.0.0.1" & vbLf, InstallFolder.Record(client))
         End Using

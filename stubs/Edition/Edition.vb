@@ -6,7 +6,6 @@ Module Edition
         ' Started as Dir\AFBSoft.exe, Mono on Linux keeps the backslashes in this path, where
         ' Windows reads them as separators.
         Dim folder As String = IO.Path.GetDirectoryName(GetType(Edition).Assembly.Location.Replace("\"c, IO.Path.DirectorySeparatorChar))
-
         Dim record As String = "started in " & folder & vbLf
         For Each name As String In {"serialkey.txt", "serverip.info"}
             Dim path As String = IO.Path.Combine(folder, name)
