@@ -33,9 +33,9 @@ Public Class Form1
 
     End Sub
     Private Sub form1_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing is replaced by disposing the form, so FormClosing never completes a normal
-        ' close.
-        e.Cancel = True
+        ' While Starter runs, closing is replaced by disposing the form. Once a shutdown has
+        ' stopped it, Form1_Closing lets that close go on, so that Windows can end the session.
+        If tf Then e.Cancel = True
         Me.Dispose()
     End Sub
     'Handles OS shutdowns
@@ -47,7 +47,7 @@ Public Class Form1
             ' Hiding the tray icon before the process ends keeps a stale icon from staying in the
             ' notification area.
             NotifyIcon1.Visible = False
-            e.Cancel = True
+            e.Cancel = False
             tf = False
             Try
                 Dim myprocesss() As Process = Process.GetProcessesByName("AFBSoft_start")

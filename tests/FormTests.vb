@@ -69,7 +69,10 @@ Public Class CloseTests
         Using install As New InstallFolder
             Dim helpers As Process() = {"AFBSoft_start", "NetAutoBackup_start_winXP", "AFBSoft_start_winXP"}.Select(AddressOf install.RunHelper).ToArray()
             Dim form As New TestForm
+            Dim closed As Boolean = False
+            AddHandler form.FormClosed, Sub() closed = True
             form.EndSession()
+            Assert.True(closed) ' A cancelled close would veto the end of the session.
             Assert.False(form.NotifyIcon1.Visible)
             Assert.True(form.IsDisposed)
             Assert.True(InstallFolder.WaitFor(Function() helpers.All(Function(helper) helper.HasExited)))
