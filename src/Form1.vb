@@ -582,7 +582,8 @@ out:
     End Function
     ''' <summary>
     ''' Returns on the first disk whose upper-cased caption contains "USB " (with the space) and has
-    ''' a logical disk. The Boolean True comes back as the string "True". Otherwise it returns "".
+    ''' the logical disk drvname ("E:" or "E:\"). The Boolean True comes back as the string "True".
+    ''' Otherwise it returns "".
     ''' </summary>
     Public Function getUsbDrive(ByVal drvname As String) As String
         Try
@@ -593,7 +594,7 @@ out:
                 Try
                     For Each pobj As Object In tmpobj.getrelated("Win32_DiskPartition")
                         For Each lobj As Object In pobj.getrelated("Win32_LogicalDisk")
-                            If tmpobj("caption").toupper.indexof("USB ") <> -1 Then
+                            If tmpobj("caption").toupper.indexof("USB ") <> -1 AndAlso lobj("DeviceID") = drvname.TrimEnd("\") Then
                                 Return True
                             End If
                         Next
