@@ -107,6 +107,5 @@ Public Class CloseTests
         Dim form As New TestForm
         form.ClickUninstall()
         Assert.True(form.IsDisposed)
-
     End Sub
 End Class
