@@ -10,7 +10,7 @@ Public Class Form1
     ''' Keeps the Starter loop running. Form1_Closing sets it False during shutdown to stop that
     ''' loop.
     ''' </summary>
-    Dim tf As Boolean = True
+    Dim keepRunning As Boolean = True
     ''' <summary>
     ''' Windows sends this message before ending the session. The flag set from it is read in
     ''' Form1_Closing.
@@ -35,7 +35,7 @@ Public Class Form1
     Private Sub form1_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         ' While Starter runs, closing is replaced by disposing the form. Once a shutdown has
         ' stopped it, Form1_Closing lets that close go on, so that Windows can end the session.
-        If tf Then e.Cancel = True
+        If keepRunning Then e.Cancel = True
         Me.Dispose()
     End Sub
     'Handles OS shutdowns
@@ -48,7 +48,7 @@ Public Class Form1
             ' notification area.
             NotifyIcon1.Visible = False
             e.Cancel = False
-            tf = False
+            keepRunning = False
             Try
                 Dim myprocesss() As Process = Process.GetProcessesByName("AFBSoft_start")
                 Dim myprocesss2 As Process
@@ -452,18 +452,18 @@ out:
         End Try
     End Sub
     ''' <summary>
-    ''' Runs until tf is False and sleeps 3000 ms per pass. Counting passes from 1, myidx reaches 3
-    ''' on pass 4 and then on every third pass after it (4, 7, 10...). So the working set is trimmed
-    ''' first after about 12 s, then about every 9 s.
+    ''' Runs until keepRunning is False and sleeps 3000 ms per pass. Counting passes from 1, myidx
+    ''' reaches 3 on pass 4 and then on every third pass after it (4, 7, 10...). So the working set is
+    ''' trimmed first after about 12 s, then about every 9 s.
     ''' </summary>
     Private Sub Starter()
         Dim myidx As Integer = 0
-        tf = True
+        keepRunning = True
         Try
             ' An exception not caught inside the loop, for example from ReadAllText or the
             ' DriveInfo constructor, lands in the outer Catch. That ends the loop and disposes the
             ' form.
-            Do While tf = True
+            Do While keepRunning = True
                 Application.DoEvents()
                 If Process.GetProcessesByName("AFBPortable").Length = 0 Then
                     If System.IO.File.Exists("c:\itsoulsoft\afbportable\exitnormal") Then
