@@ -426,10 +426,9 @@ out:
     ''' bare letter; ":\" is appended here.
     ''' </summary>
     Shared Sub Start(ByVal driveletter As String)
-        Dim z As Integer = 0
-        Dim xrun As Object = True
+        Dim attempts As Integer = 0
         Try
-            Do While z < 4
+            Do While attempts < 4
                 ' Sleep blocks this thread, so DoEvents keeps pending window messages moving
                 ' between waits.
                 Application.DoEvents()
@@ -445,19 +444,19 @@ out:
                     End If
                 End If
                 Threading.Thread.Sleep(1300)
-                z = z + 1
+                attempts = attempts + 1
             Loop
         Catch ex As Exception
 
         End Try
     End Sub
     ''' <summary>
-    ''' Runs until keepRunning is False and sleeps 3000 ms per pass. Counting passes from 1, myidx
-    ''' reaches 3 on pass 4 and then on every third pass after it (4, 7, 10...). So the working set is
-    ''' trimmed first after about 12 s, then about every 9 s.
+    ''' Runs until keepRunning is False and sleeps 3000 ms per pass. Counting passes from 1,
+    ''' passCount reaches 3 on pass 4 and then on every third pass after it (4, 7, 10...). So the
+    ''' working set is trimmed first after about 12 s, then about every 9 s.
     ''' </summary>
     Private Sub Starter()
-        Dim myidx As Integer = 0
+        Dim passCount As Integer = 0
         keepRunning = True
         Try
             ' An exception not caught inside the loop, for example from ReadAllText or the
@@ -524,7 +523,7 @@ out:
 out:
                 Threading.Thread.Sleep(3000)
                 Try
-                    If myidx = 3 Then
+                    If passCount = 3 Then
                         Try
                             ' Passing -1 for both sizes asks Windows to trim this process's
                             ' working set.
@@ -532,12 +531,12 @@ out:
                         Catch ex As Exception
 
                         End Try
-                        myidx = 0
+                        passCount = 0
                     End If
                 Catch ex As Exception
 
                 End Try
-                myidx = myidx + 1
+                passCount = passCount + 1
             Loop
         Catch ex As Exception
 
