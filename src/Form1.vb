@@ -493,9 +493,9 @@ out:
                             ' marker DLL wins. Each drive has its own Try, so a drive that fails
                             ' to answer does not stop the scan.
                             If System.IO.File.Exists("C:\ITSOULSOFT\AFBPORTABLE\portabledir.lst") Then
-                                Dim appdir As Object = System.IO.File.ReadAllText("C:\ITSOULSOFT\AFBPORTABLE\portabledir.lst")
-                                If System.IO.File.Exists(appdir) Then
-                                    Process.Start(appdir)
+                                Dim appPath As String = System.IO.File.ReadAllText("C:\ITSOULSOFT\AFBPORTABLE\portabledir.lst")
+                                If System.IO.File.Exists(appPath) Then
+                                    Process.Start(appPath)
                                     GoTo out
                                 End If
                                 For Each d As System.IO.DriveInfo In System.IO.DriveInfo.GetDrives
