@@ -549,7 +549,6 @@ out:
     ''' with USBSTOR, and False otherwise. WMI errors are not caught here.
     ''' </summary>
     Public Function judgeUsbDrive(ByVal driveletter As String) As Boolean
-        Dim usbLetter As String = ""
         Dim oDisk As ManagementObject
         ' The trailing backslash is trimmed so "E:\" and "E:" both form the key "E:".
         oDisk = New ManagementObject("Win32_LogicalDisk.DeviceID='" _
@@ -559,7 +558,7 @@ out:
         Dim manageDisk As ManagementObject
         Dim classDisk As ManagementClass
         Dim manageDiskCollection As ManagementObjectCollection
-        Dim pnpDeviceId As Object
+        Dim pnpDeviceId As String
         For Each diskPartition In oDisk.GetRelated("Win32_DiskPartition")
             For Each diskDrive In diskPartition.GetRelated("Win32_DiskDrive")
                 classDisk = New ManagementClass("Win32_DiskDrive")
@@ -586,14 +585,14 @@ out:
     ''' </summary>
     Public Function getUsbDrive(ByVal drvname As String) As String
         Try
-            Dim n As New System.Management.ManagementClass("Win32_DiskDrive")
-            Dim instances As ManagementObjectCollection = n.GetInstances
-            Dim tmpobj As Object
-            For Each tmpobj In instances
+            Dim classDisk As New System.Management.ManagementClass("Win32_DiskDrive")
+            Dim instances As ManagementObjectCollection = classDisk.GetInstances
+            Dim diskDrive As Object
+            For Each diskDrive In instances
                 Try
-                    For Each pobj As Object In tmpobj.getrelated("Win32_DiskPartition")
-                        For Each lobj As Object In pobj.getrelated("Win32_LogicalDisk")
-                            If tmpobj("caption").toupper.indexof("USB ") <> -1 AndAlso lobj("DeviceID") = drvname.TrimEnd("\") Then
+                    For Each diskPartition As Object In diskDrive.getrelated("Win32_DiskPartition")
+                        For Each logicalDisk As Object In diskPartition.getrelated("Win32_LogicalDisk")
+                            If diskDrive("caption").toupper.indexof("USB ") <> -1 AndAlso logicalDisk("DeviceID") = drvname.TrimEnd("\") Then
                                 Return True
                             End If
                         Next
@@ -646,8 +645,8 @@ out:
         Dim manageDisk As ManagementObject
         Dim classDisk As ManagementClass
         Dim manageDiskCollection As ManagementObjectCollection
-        Dim pnpDeviceId As Object
-        Dim garbarr() As String
+        Dim pnpDeviceId As String
+        Dim pieces() As String
         For Each diskPartition In oDisk.GetRelated("Win32_DiskPartition")
             For Each diskDrive In diskPartition.GetRelated("Win32_DiskDrive")
                 classDisk = New ManagementClass("Win32_DiskDrive")
@@ -664,8 +663,8 @@ out:
                         ' The PnP ID is split on both '\' and '&' and the second-to-last piece is
                         ' taken. For example "USBSTOR\DISK&VEN_X&PROD_Y\1234ABCD&0" gives
                         ' "1234ABCD".
-                        garbarr = (pnpDeviceId.Split("\&".ToCharArray))
-                        SerialNumber = garbarr(garbarr.Length - 2)
+                        pieces = pnpDeviceId.Split("\&".ToCharArray)
+                        SerialNumber = pieces(pieces.Length - 2)
                     End If
                 Next
             Next
