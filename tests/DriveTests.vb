@@ -1,4 +1,4 @@
-''' <summary>Jobs 7 to 10: Form1's drive queries, answered by the WMI stand-in from wmi.txt.</summary>
+''' <summary>Form1's drive queries, answered by the WMI stand-in from wmi.txt.</summary>
 Public Class DriveTests
     Implements IDisposable
 

@@ -14,7 +14,7 @@ Public Class TestForm
     End Sub
 End Class
 
-''' <summary>Job 3: Form1.Start launches the portable edition from a drive letter.</summary>
+''' <summary>Form1.Start launches the portable edition from a drive letter.</summary>
 Public Class StartTests
     Implements IDisposable
 
@@ -62,7 +62,7 @@ Public Class StartTests
     End Sub
 End Class
 
-''' <summary>Jobs 4 to 6: shutdown, ordinary close and Uninstall.</summary>
+''' <summary>Shutdown, ordinary close and Uninstall.</summary>
 Public Class CloseTests
     <Fact>
     Public Sub ShutdownStopsHelpersHidesTrayIconAndDisposes()

@@ -1,4 +1,4 @@
-''' <summary>Job 1: the program, started from its install folder, launches the installed edition.</summary>
+''' <summary>The program, started from its install folder, launches the installed edition.</summary>
 Public Class LaunchTests
     <Fact>
     Public Sub OnlyTheEarlierEditionInLoadOrderIsStarted()
@@ -37,7 +37,7 @@ Public Class LaunchTests
     End Sub
 End Class
 
-''' <summary>Job 2: Starter, run by Form1_Load, keeps the portable edition running.</summary>
+''' <summary>Starter, run by Form1_Load, keeps the portable edition running.</summary>
 Public Class StarterTests
     <Fact>
     Public Sub ProgramNamedInPortableDirListIsStarted()
